@@ -335,13 +335,12 @@ Public Class MACAddresses
 
     End Function
     ''' <summary>
-    ''' Uses the third entry of the address list, so the name must resolve to at least three
-    ''' addresses.
+    ''' Uses the first entry of the address list.
     ''' </summary>
     Public Shared Function GetIP(ByVal computerName As String) As String
 
         Dim strIP As String = ""
-        strIP = System.Net.Dns.GetHostEntry(computerName).AddressList(2).ToString()
+        strIP = System.Net.Dns.GetHostEntry(computerName).AddressList(0).ToString()
         Return strIP
 
     End Function
@@ -567,11 +566,11 @@ Public Class MACAddresses
                 strData &= Environment.NewLine.ToString
             Next
 
-            ' Each row ends in a comma plus a two-character newline, so cutting the last three
-            ' characters drops the final newline and the last row's trailing comma before one
-            ' newline is added back. For example "...,Gateway," followed by CRLF becomes
-            ' "...,Gateway" followed by CRLF. This assumes at least one row was written.
-            strData = strData.Substring(0, strData.Length - 3) & _
+            ' Each row ends in a comma plus a newline, so cutting the newline's length plus one
+            ' character drops the final newline and the last row's trailing comma before one
+            ' newline is added back. For example "...,Gateway," followed by a newline becomes
+            ' "...,Gateway" followed by a newline. This assumes at least one row was written.
+            strData = strData.Substring(0, strData.Length - Environment.NewLine.Length - 1) & _
                 Environment.NewLine.ToString
 
             Dim sw As New StreamWriter(SaveFileDialog1.FileName)
