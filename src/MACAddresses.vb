@@ -126,18 +126,19 @@ Public Class MACAddresses
     End Function
 
     ''' <summary>
-    ''' Process.Start returns without waiting for iptable2.exe. The helper and the worker run side
-    ''' by side, and the completed handler later reads output.txt from the same folder.
+    ''' iptable2.exe has written output.txt before the worker starts, so the completed handler
+    ''' reads this run's table from the same folder.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        ' A click while the worker is still busy from an earlier click is ignored.
+        If BackgroundWorker1.IsBusy Then Return
         DataGridView1.Rows.Clear()
         'show progress bar animation
         ProgressBar1.Style = ProgressBarStyle.Marquee
         ProgressBar1.MarqueeAnimationSpeed = 10
         'start the background worker
         'Using iptable2
-        System.Diagnostics.Process.Start(System.Windows.Forms.Application.StartupPath & "\iptable2.exe")
-        ' RunWorkerAsync throws if the worker is still busy from an earlier click.
+        System.Diagnostics.Process.Start(System.Windows.Forms.Application.StartupPath & "\iptable2.exe").WaitForExit()
         BackgroundWorker1.RunWorkerAsync()
     End Sub
 
@@ -432,6 +433,7 @@ Public Class MACAddresses
         Dim oClass As New ManagementClass("win32_networkadapter")
         Dim oScope As New ManagementScope("\\" & _
         Convert.ToString(TextBox1.Text) & "\root\cimv2")
+        oClass.Scope = oScope
 
         For Each oObj As ManagementObject In oClass.GetInstances()
             Try
@@ -451,7 +453,7 @@ Public Class MACAddresses
     End Sub
 
     Private Sub backgroundWorker2_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso e.Error Is Nothing Then
             ProgressBar1.Style = ProgressBarStyle.Continuous
             ProgressBar1.Value = 100
         Else
@@ -499,7 +501,7 @@ Public Class MACAddresses
         Dim macAddressBytes As Byte() = New Byte(5) {}
         Dim macAddressBytesLength As UInt32 = CUInt(macAddressBytes.Length)
 
-        Dim retValue As Integer = SendARP(CInt(ipInfo.AddressList.GetValue(2)), 0, macAddressBytes, macAddressBytesLength)
+        Dim retValue As Integer = SendARP(IPv4AddressBytesToInteger(ipInfo.AddressList(0)), 0, macAddressBytes, macAddressBytesLength)
 
         If retValue <> 0 Then
             ' Error: something went wrong.
@@ -525,8 +527,9 @@ Public Class MACAddresses
         For i = 0 To DataGridView1.CurrentRow.Cells.Count - 1
             row(i) = DataGridView1.CurrentRow.Cells(i).Value.ToString()
         Next
-        ' Always copies the MAC column (index 4). Clipboard.SetText rejects empty text, so that
-        ' cell must hold a value.
+        ' Always copies the MAC column (index 4). Clipboard.SetText rejects empty text, so a row
+        ' without a MAC, such as the loopback's, copies nothing.
+        If CStr(DataGridView1.CurrentRow.Cells(4).Value) = "" Then Return
         Clipboard.SetText(CStr(DataGridView1.CurrentRow.Cells(4).Value))
 
     End Sub
@@ -582,6 +585,8 @@ Public Class MACAddresses
 
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        ' A click while the worker is still busy from an earlier click is ignored.
+        If BackgroundWorker2.IsBusy Then Return
         rtbDetails.Clear()
         ' An empty host field stops here before the worker starts.
         If Me.TextBox1.Text <> "" Then
@@ -637,7 +642,7 @@ Public Class MACAddresses
         Dim oObj As New ManagementObject( _
           WmiClause & "='" & Instance & "'")
         ' Same as GetDetails but with a fixed scope path instead of the entered host.
-        Dim oScope As New ManagementScope("\\..\root\cimv2")
+        Dim oScope As New ManagementScope("\\.\root\cimv2")
         oObj.Scope = oScope
         oObj.Get()
 

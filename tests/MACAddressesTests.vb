@@ -17,6 +17,7 @@ Public Class MACAddressesTests
     End Function
 
     Private ReadOnly form As MACAddresses
+    Private ReadOnly timer As New Timer With {.Interval = 200}
 
     Public Sub New()
         ' As when the program is started: its folder holds iptable2.exe and output.txt.
@@ -27,6 +28,7 @@ Public Class MACAddressesTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
         form.Dispose()
     End Sub
 
@@ -52,6 +54,18 @@ Public Class MACAddressesTests
         End While
     End Sub
 
+    ''' <summary>Answers the first dialog that the form opens, as a user does, once it shows.</summary>
+    Private Sub AnswerDialog(ByVal answer As Action(Of Form))
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot form)
+                If dialog Is Nothing Then Return
+                timer.Stop()
+                answer(dialog)
+            End Sub
+        timer.Start()
+    End Sub
+
     Private Shared Function DashedMac(ByVal oInterface As NetworkInterface) As String
         Return BitConverter.ToString(oInterface.GetPhysicalAddress().GetAddressBytes())
     End Function
@@ -69,6 +83,11 @@ Public Class MACAddressesTests
 
     <Fact>
     Public Sub GetAllListsEveryInterfaceAndTheHelpersArpRows()
+        ' As on a first run, the helper's file is not there yet; a second click comes while the worker is busy.
+        Dim sOutput As String = Path.Combine(Application.StartupPath, "output.txt")
+        File.Delete(sOutput)
+        Find(Of Button)("Button1").PerformClick()
+        Assert.True(File.Exists(sOutput))
         Find(Of Button)("Button1").PerformClick()
         WaitForWorker()
         Dim rows As List(Of String()) = Grid().Rows.Cast(Of DataGridViewRow)().Select(
@@ -98,12 +117,23 @@ Public Class MACAddressesTests
     End Sub
 
     <Fact>
-    Public Sub GetDetailsOfAnotherMachineShowsItsMac()
-        Dim entry As String() = ArpTable().First(Function(e) e(2) <> "0x0")
-        Find(Of TextBox)("TextBox1").Text = entry(0)
+    Public Sub GetDetailsOfAnotherMachineSaysWhenItsAdaptersCannotBeRead()
+        ' The stand-in reaches no other machine's WMI, as a machine that does not answer.
+        Find(Of TextBox)("TextBox1").Text = ArpTable().First(Function(e) e(2) <> "0x0")(0)
+        Dim message As String = Nothing
+        AnswerDialog(Sub(dialog)
+                         message = CStr(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog))
+                         dialog.Close()
+                     End Sub)
         Find(Of Button)("Button3").PerformClick()
-        WaitForWorker()
-        Assert.Equal(entry(3).ToUpper().Replace(":", "-"), form.Controls("rtbDetails").Text)
+        Find(Of Button)("Button3").PerformClick()
+        Dim deadline As Date = Date.Now.AddSeconds(60)
+        While message Is Nothing AndAlso Date.Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Equal("Can not resolve the Host Name or Address. Is this resource protected?", message)
+        Assert.Equal("", form.Controls("rtbDetails").Text)
     End Sub
 
     <Fact>
@@ -116,8 +146,15 @@ Public Class MACAddressesTests
     <Fact>
     Public Sub DoubleClickOnARowCopiesItsMac()
         Grid().Rows.Add("-", "-", "-", "10.0.0.2", "0A-1B-2C-3D-4E-5F", "-", "-")
-        Grid().CurrentCell = Grid().Rows(0).Cells(0)
-        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid(), {EventArgs.Empty})
+        Grid().Rows.Add("vm", "lo", "lo", "-", "", "Loopback", "")
+        Dim doubleClick = Sub(row As Integer)
+                              Grid().CurrentCell = Grid().Rows(row).Cells(0)
+                              GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid(), {EventArgs.Empty})
+                          End Sub
+        doubleClick(0)
+        Assert.Equal("0A-1B-2C-3D-4E-5F", Clipboard.GetText())
+        ' The loopback's row has no MAC: the clipboard keeps what it held.
+        doubleClick(1)
         Assert.Equal("0A-1B-2C-3D-4E-5F", Clipboard.GetText())
     End Sub
 
@@ -126,17 +163,11 @@ Public Class MACAddressesTests
         Grid().Rows.Add("vm", "eth0", "eth0", "10.0.0.2", "0A-1B-2C-3D-4E-5F", "Ethernet", "10.0.0.1")
         Grid().Rows.Add("-", "-", "-", "10.0.0.1", "0A-1B-2C-3D-4E-60", "-", "-")
         Dim sPath As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
-        ' Answers the dialog as a user does: types the file name into its focused box and presses Save.
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick,
-            Sub()
-                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot form)
-                If dialog Is Nothing Then Return
-                answer.Stop()
-                dialog.Controls.OfType(Of ComboBox)().First(Function(c) c.Focused).Text = sPath
-                dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
-            End Sub
-        answer.Start()
+        ' Types the file name into the dialog's focused box and presses Save.
+        AnswerDialog(Sub(dialog)
+                         dialog.Controls.OfType(Of ComboBox)().First(Function(c) c.Focused).Text = sPath
+                         dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+                     End Sub)
         ClickFileMenu("SaveToCSVToolStripMenuItem")
         Assert.Equal({"Column1,Column2,Column3,Column4,Column5,Column6,Column7",
                       "vm,eth0,eth0,10.0.0.2,0A-1B-2C-3D-4E-5F,Ethernet,10.0.0.1,",

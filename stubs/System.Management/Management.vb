@@ -124,12 +124,17 @@ Namespace System.Management
     End Class
 
     Public Class ManagementClass
+        Public Scope As ManagementScope
+
         ''' <summary>Only win32_networkadapter is asked for.</summary>
         Public Sub New(ByVal path As String)
         End Sub
 
         ''' <summary>The instances of win32_networkadapter: one per interface of this machine.</summary>
         Public Function GetInstances() As List(Of ManagementObject)
+            If Scope IsNot Nothing AndAlso Not Scope.IsThisMachine() Then
+                Throw New COMException("The RPC server is unavailable.", &H800706BA)
+            End If
             Dim instances As New List(Of ManagementObject)
             For Each oInterface As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
                 Dim values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
