@@ -45,13 +45,18 @@ Public Class MACAddressesTests
         file.DropDownItems(name).PerformClick()
     End Sub
 
-    ''' <summary>Lets the form handle its messages until a worker's completed handler fills the bar.</summary>
-    Private Sub WaitForWorker()
+    ''' <summary>Lets the form handle its messages until the condition holds, for at most a minute.</summary>
+    Private Sub WaitUntil(ByVal condition As Func(Of Boolean))
         Dim deadline As Date = Date.Now.AddSeconds(60)
-        While Find(Of ProgressBar)("ProgressBar1").Value < 100 AndAlso Date.Now < deadline
+        While Not condition() AndAlso Date.Now < deadline
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
+    End Sub
+
+    ''' <summary>Waits until a worker's completed handler fills the bar.</summary>
+    Private Sub WaitForWorker()
+        WaitUntil(Function() Find(Of ProgressBar)("ProgressBar1").Value = 100)
     End Sub
 
     ''' <summary>Answers the first dialog that the form opens, as a user does, once it shows.</summary>
@@ -127,11 +132,7 @@ Public Class MACAddressesTests
                      End Sub)
         Find(Of Button)("Button3").PerformClick()
         Find(Of Button)("Button3").PerformClick()
-        Dim deadline As Date = Date.Now.AddSeconds(60)
-        While message Is Nothing AndAlso Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        WaitUntil(Function() message IsNot Nothing)
         Assert.Equal("Can not resolve the Host Name or Address. Is this resource protected?", message)
         Assert.Equal("", form.Controls("rtbDetails").Text)
     End Sub

@@ -17,16 +17,17 @@ Namespace System.Management
             Host = path.TrimStart("\"c).Split("\"c)(0)
         End Sub
 
-        Friend Function IsThisMachine() As Boolean
+        ''' <summary>Only this machine answers; another one is unreachable, as WMI finds it.</summary>
+        Friend Sub Connect()
             If Host = "." OrElse String.Equals(Host, "localhost", StringComparison.OrdinalIgnoreCase) OrElse
-               String.Equals(Host, Dns.GetHostName(), StringComparison.OrdinalIgnoreCase) Then Return True
+               String.Equals(Host, Dns.GetHostName(), StringComparison.OrdinalIgnoreCase) Then Return
             For Each oInterface As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
                 For Each oAddress As UnicastIPAddressInformation In oInterface.GetIPProperties().UnicastAddresses
-                    If oAddress.Address.ToString() = Host Then Return True
+                    If oAddress.Address.ToString() = Host Then Return
                 Next
             Next
-            Return False
-        End Function
+            Throw New COMException("The RPC server is unavailable.", &H800706BA)
+        End Sub
     End Class
 
     Public Class PropertyData
@@ -65,9 +66,7 @@ Namespace System.Management
 
         ''' <summary>Reads the configuration of the interface whose index the path names.</summary>
         Public Sub [Get]()
-            If Scope IsNot Nothing AndAlso Not Scope.IsThisMachine() Then
-                Throw New COMException("The RPC server is unavailable.", &H800706BA)
-            End If
+            Scope?.Connect()
             Dim sIndex As String = sPath.Split("'"c)(1)
             For Each oInterface As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
                 If KernelValue(oInterface, "ifindex") = sIndex Then
@@ -132,9 +131,7 @@ Namespace System.Management
 
         ''' <summary>The instances of win32_networkadapter: one per interface of this machine.</summary>
         Public Function GetInstances() As List(Of ManagementObject)
-            If Scope IsNot Nothing AndAlso Not Scope.IsThisMachine() Then
-                Throw New COMException("The RPC server is unavailable.", &H800706BA)
-            End If
+            Scope?.Connect()
             Dim instances As New List(Of ManagementObject)
             For Each oInterface As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
                 Dim values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
