@@ -355,15 +355,14 @@ Public Class MACAddresses
                 Dim str As String = strAllRows(i)
                 ' Each line of output.txt is split on "-". The first part is shown as the address
                 ' and the second as the MAC. Only lines whose first part contains "192." are
-                ' added, and such a line must contain a "-" or splitTbl2(1) does not exist.
-                Dim splitTbl2() As String = str.Split("-")
-                If splitTbl2(0).Contains("192.") Then
-                    Dim everythingIWant2 As String = _
-                    "-?-?-?" & splitTbl2(0) & "?" & _
-                    splitTbl2(1) & "?-?-"
-                    Dim stringSplitStringValue2 As String = everythingIWant2
-                    Dim intoparts2() As String = stringSplitStringValue2.Split("?")
-                    DataGridView1.Rows.Add(intoparts2)
+                ' added, and such a line must contain a "-" or lineParts(1) does not exist.
+                Dim lineParts() As String = str.Split("-")
+                If lineParts(0).Contains("192.") Then
+                    Dim rowText As String = _
+                    "-?-?-?" & lineParts(0) & "?" & _
+                    lineParts(1) & "?-?-"
+                    Dim rowValues() As String = rowText.Split("?")
+                    DataGridView1.Rows.Add(rowValues)
                 End If
             Next
             For Each row As DataGridViewRow In DataGridView1.Rows
