@@ -152,7 +152,7 @@ Public Class MACAddresses
 
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
 
-        Dim TempDescLocalIP As String
+        Dim LocalMac As String
         Dim DescLocalIP As String
         Dim Gateway As String
         Dim iAddressCount As Integer
@@ -191,10 +191,10 @@ Public Class MACAddresses
                     End If
                 Next
 
-                TempDescLocalIP = oInterface.GetPhysicalAddress().ToString()
+                LocalMac = oInterface.GetPhysicalAddress().ToString()
 
-                If TempDescLocalIP <> "" Then
-                    Dim chars As Char() = TempDescLocalIP.ToCharArray()
+                If LocalMac <> "" Then
+                    Dim chars As Char() = LocalMac.ToCharArray()
                     ' The hex string has no separators. Twelve characters give an array of seven
                     ' slots; slots 0 to 5 get a pair and a dash, and slot 6 stays Nothing and adds
                     ' nothing. The string must have an even length, or chars(i + 1) runs past the
@@ -205,11 +205,11 @@ Public Class MACAddresses
                         strMacArray(x) = chars(i).ToString & chars(i + 1).ToString & "-"
                         x += 1
                     Next
-                    TempDescLocalIP = ""
+                    LocalMac = ""
                     For Each value In strMacArray
-                        TempDescLocalIP = TempDescLocalIP + value
+                        LocalMac = LocalMac + value
                     Next
-                    TempDescLocalIP = TempDescLocalIP.Substring(0, TempDescLocalIP.Length - 1)
+                    LocalMac = LocalMac.Substring(0, LocalMac.Length - 1)
                 End If
 
                 ' Display information for operational network interfaces.
@@ -222,7 +222,7 @@ Public Class MACAddresses
                                         oInterface.Name & "?" & _
                                         oInterface.Description & "?" & _
                                         LocalIP & "?" & _
-                                        TempDescLocalIP.ToString() & "?" _
+                                        LocalMac & "?" _
                                          & oInterface.NetworkInterfaceType.ToString() & "?" & _
                                          Gateway
 
@@ -230,7 +230,7 @@ Public Class MACAddresses
                     DescLocalIP = DNSName & "?" & _
                                         oInterface.Name & "?" & _
                                         oInterface.Description & _
-                                        "?-?" & TempDescLocalIP.ToString() & _
+                                        "?-?" & LocalMac & _
                                         "?" & oInterface.NetworkInterfaceType.ToString() & _
                                         "?" & Gateway
                 End If
