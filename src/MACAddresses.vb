@@ -690,23 +690,23 @@ Public Class MACAddresses
     ''' input comes back empty.
     ''' </summary>
     Public Function convMac(ByVal s As String) As String
-        Dim macAddreess = s
-        If Not (macAddreess = "") Then
-            Dim chars As Char() = macAddreess.ToCharArray()
+        Dim macAddress = s
+        If Not (macAddress = "") Then
+            Dim chars As Char() = macAddress.ToCharArray()
             Dim strMacArray(chars.Length / 2) As String
             Dim x As Integer = 0
             For i = 0 To chars.Length - 1 Step 2
                 strMacArray(x) = chars(i).ToString & chars(i + 1).ToString & "-"
                 x += 1
             Next
-            macAddreess = ""
+            macAddress = ""
             For Each value In strMacArray
-                macAddreess = macAddreess + value
+                macAddress = macAddress + value
             Next
-            macAddreess = macAddreess.Substring(0, macAddreess.Length - 1)
-            Return macAddreess
+            macAddress = macAddress.Substring(0, macAddress.Length - 1)
+            Return macAddress
         End If
-        Return macAddreess
+        Return macAddress
     End Function
 
     Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
