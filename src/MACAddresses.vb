@@ -431,7 +431,7 @@ Public Class MACAddresses
 
         Dim oClass As New ManagementClass("win32_networkadapter")
         Dim oScope As New ManagementScope("\\" & _
-        Convert.ToString(TextBox1.Text) & "\root\cimv2")
+        TextBox1.Text & "\root\cimv2")
         oClass.Scope = oScope
 
         For Each oObj As ManagementObject In oClass.GetInstances()
@@ -555,7 +555,7 @@ Public Class MACAddresses
                 strData &= dc.Name & ","
             Next
             strData = strData.Substring(0, strData.Length - 1) & _
-                Environment.NewLine.ToString
+                Environment.NewLine
 
             ' Data
             For Each dr As DataGridViewRow In DataGridView1.Rows
@@ -565,7 +565,7 @@ Public Class MACAddresses
                     End If
                 Next
 
-                strData &= Environment.NewLine.ToString
+                strData &= Environment.NewLine
             Next
 
             ' Each row ends in a comma plus a newline, so cutting the newline's length plus one
@@ -573,7 +573,7 @@ Public Class MACAddresses
             ' newline is added back. For example "...,Gateway," followed by a newline becomes
             ' "...,Gateway" followed by a newline. This assumes at least one row was written.
             strData = strData.Substring(0, strData.Length - Environment.NewLine.Length - 1) & _
-                Environment.NewLine.ToString
+                Environment.NewLine
 
             Dim sw As New StreamWriter(SaveFileDialog1.FileName)
 
@@ -607,7 +607,7 @@ Public Class MACAddresses
         Dim oObj As New ManagementObject( _
           WmiClause & "='" & Instance & "'")
         Dim oScope As New ManagementScope("\\" & _
-        Convert.ToString(TextBox1.Text) & "\root\cimv2")
+        TextBox1.Text & "\root\cimv2")
         oObj.Scope = oScope
         oObj.Get()
 
