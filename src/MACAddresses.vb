@@ -328,11 +328,7 @@ Public Class MACAddresses
 
     Public Shared Function GetHostname(ByVal computerName As String) As String
 
-        Dim strHostName As String = ""
-
-        strHostName = System.Net.Dns.GetHostEntry(computerName).HostName
-
-        Return strHostName
+        Return System.Net.Dns.GetHostEntry(computerName).HostName
 
     End Function
     ''' <summary>
@@ -340,9 +336,7 @@ Public Class MACAddresses
     ''' </summary>
     Public Shared Function GetIP(ByVal computerName As String) As String
 
-        Dim strIP As String = ""
-        strIP = System.Net.Dns.GetHostEntry(computerName).AddressList(0).ToString()
-        Return strIP
+        Return System.Net.Dns.GetHostEntry(computerName).AddressList(0).ToString()
 
     End Function
 
@@ -445,8 +439,7 @@ Public Class MACAddresses
 
                 End If
             Catch ex As Exception
-                Dim strDetails As String = GetMacAddress(TextBox1.Text).ToString
-                worker.ReportProgress(0, strDetails)
+                worker.ReportProgress(0, GetMacAddress(TextBox1.Text))
             End Try
         Next
     End Sub
@@ -464,8 +457,7 @@ Public Class MACAddresses
     ''' </summary>
     Private Sub backgroundWorker2_ProgressChanged(ByVal sender As Object, _
      ByVal e As ProgressChangedEventArgs) Handles BackgroundWorker2.ProgressChanged
-        Dim sDetails As String = CType(e.UserState, String)
-        rtbDetails.Text = sDetails
+        rtbDetails.Text = CType(e.UserState, String)
 
     End Sub
     ''' <summary>
@@ -482,8 +474,6 @@ Public Class MACAddresses
     ''' Otherwise the MAC is lower-case and colon-separated, unlike the dash format used elsewhere.
     ''' </summary>
     Private Function GetMACAddressFromARP(ByVal hostNameOrAddress As String) As String
-        Dim macAddress As String = Nothing
-
         If Not IsHostAccessible(hostNameOrAddress) Then
             ' Error: Host is not accessible
             Return Nothing
@@ -515,9 +505,7 @@ Public Class MACAddresses
         Next i
 
 
-        macAddress = macAddressString.ToString()
-
-        Return macAddress
+        Return macAddressString.ToString()
     End Function
 
     Private Sub DataGridView1_DoubleClick(sender As Object, e As EventArgs) Handles DataGridView1.DoubleClick
@@ -632,9 +620,7 @@ Public Class MACAddresses
 
         sBuffer.Append(ControlChars.CrLf)
 
-        Dim sDetails As String = sBuffer.ToString()
-
-        Return sDetails
+        Return sBuffer.ToString()
     End Function
     Private Function GetDetails2(ByVal WmiClause As String, _
        ByVal Instance As String) As String
@@ -663,9 +649,7 @@ Public Class MACAddresses
 
         sBuffer.Append(ControlChars.CrLf)
 
-        Dim sDetails As String = sBuffer.ToString()
-
-        Return sDetails
+        Return sBuffer.ToString()
     End Function
     ''' <summary>
     ''' An empty array gives an empty string, and the trailing space is trimmed.
