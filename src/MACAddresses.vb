@@ -368,8 +368,7 @@ Public Class MACAddresses
             Next
 
             ProgressBar1.Style = ProgressBarStyle.Continuous
-            ' 100 is the default Maximum, so this shows a full bar.
-            ProgressBar1.Value = 100
+            ProgressBar1.Value = ProgressBar1.Maximum
         End If
     End Sub
 
@@ -447,7 +446,7 @@ Public Class MACAddresses
     Private Sub backgroundWorker2_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
         If Not e.Cancelled AndAlso e.Error Is Nothing Then
             ProgressBar1.Style = ProgressBarStyle.Continuous
-            ProgressBar1.Value = 100
+            ProgressBar1.Value = ProgressBar1.Maximum
         Else
             MessageBox.Show("Can not resolve the Host Name or Address. Is this resource protected?")
         End If
