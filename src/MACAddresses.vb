@@ -18,7 +18,7 @@ Public Class MACAddresses
     <StructLayout(LayoutKind.Sequential)> _
     Public Class MIB_TCPROW
         ''' <summary>
-        ''' 'values from MIB_TCP_STATE
+        ''' values from MIB_TCP_STATE
         ''' </summary>
         Public dwState As Integer
         ''' <summary>
@@ -45,7 +45,7 @@ Public Class MACAddresses
         <MarshalAs(UnmanagedType.U4)> Public dwPhysAddrLen As Integer
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Public dwPhysAddr As Byte()
         <MarshalAs(UnmanagedType.U4)> Public dwAddr As Integer
-        <MarshalAs(UnmanagedType.U4)> Public dwstructure As Integer
+        <MarshalAs(UnmanagedType.U4)> Public dwType As Integer
     End Structure
 
 
