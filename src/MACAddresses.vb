@@ -621,11 +621,11 @@ Public Class MACAddresses
 
         Return sBuffer.ToString()
     End Function
-    Private Function GetDetails2(ByVal WmiClause As String, _
+    Private Function GetLocalDetails(ByVal WmiClause As String, _
        ByVal Instance As String) As String
         Dim oObj As New ManagementObject( _
           WmiClause & "='" & Instance & "'")
-        ' Same as GetDetails but with a fixed scope path instead of the entered host.
+        ' Same as GetDetails but with this machine's scope path instead of the entered host's.
         Dim oScope As New ManagementScope("\\.\root\cimv2")
         oObj.Scope = oScope
         oObj.Get()
